@@ -1,0 +1,29 @@
+Partial Class CDtmGUIControl
+    Inherits DtmMainLib.GUI.CJaldetoActiveXInterface
+
+#Region " Windows Form Designer generated code "
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        components = New System.ComponentModel.Container
+        Me.Name = "CDtmGUIControl"
+        Me.Size = New System.Drawing.Size(776, 640)
+    End Sub
+
+#End Region
+
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not components Is Nothing Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+End Class

@@ -3,9 +3,8 @@ Option Explicit On
 Imports IKS.DTM
 
 <ComClass(CDtmGUIControl.ClassId, CDtmGUIControl.InterfaceId, CDtmGUIControl.EventsId), _
-    System.Runtime.InteropServices.ComVisible(True), System.Runtime.InteropServices.Guid(ClassId), _
-    System.Runtime.InteropServices.ProgId(CDtmGUIControl.ProgIdId), _
-    System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
+    System.Runtime.InteropServices.ComVisible(True), _
+    System.Runtime.InteropServices.ProgId(CDtmGUIControl.ProgIdId)> _
 Public Class CDtmGUIControl
     ''' <summary>
     ''' These GUIDs and the ProgId are the COM identity hosts record at registration; changing them

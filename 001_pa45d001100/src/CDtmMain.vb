@@ -1,8 +1,8 @@
 Option Strict On
 Option Explicit On
 <ComClass(CDtmMain.ClassId, CDtmMain.InterfaceId, CDtmMain.EventsId), _
-    System.Runtime.InteropServices.ComVisible(True), System.Runtime.InteropServices.Guid(ClassId), _
-System.Runtime.InteropServices.ProgId(ProgIdId)> Public Class CDtmMain
+    System.Runtime.InteropServices.ComVisible(True), _
+System.Runtime.InteropServices.ProgId(CDtmMain.ProgIdId)> Public Class CDtmMain
     Inherits DtmMainLib.DtmMain.CDtmMainPrototypeProfibus
 
     Public Const ClassId As String = "0D1D0520-937E-4672-8BAC-9544348E59C6"

@@ -10,7 +10,7 @@ Imports C1.Win.C1Input
 Imports MIDETRA.UTI.VB
 Imports MIDETRA.UTI.CTypeUtils
 Imports MIDETRA.DTM
-Imports MIDETRA.DTM.PrivateFunctions
+Imports IKS.DTM.PrivateFunctions
 Imports MIDETRA.DTM.DataModel
 
 

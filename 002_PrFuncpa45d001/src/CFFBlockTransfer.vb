@@ -1,5 +1,5 @@
 Imports System.Timers
-Imports MIDETRA.DTM.PrivateFunctions
+Imports IKS.DTM.PrivateFunctions
 Imports CAnsiCFormatter
 
 Friend Class CFFBlockTransfer
@@ -37,7 +37,7 @@ Friend Class CFFBlockTransfer
             Return m_TimeStamp
         End Get
     End Property
-    Public ReadOnly Property IFA() As MIDETRA.DTM.PrivateFunctions.IFunctionArgument()
+    Public ReadOnly Property IFA() As IKS.DTM.PrivateFunctions.IFunctionArgument()
         Get
             Return m_FunArgs
         End Get
@@ -65,7 +65,7 @@ Friend Class CFFBlockTransfer
         m_Timer = Nothing
         Return True
     End Function
-    Friend Function Init(ByVal a_args() As MIDETRA.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As MIDETRA.DTM.PrivateFunctions.IAppEnvironment) As Boolean
+    Friend Function Init(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment) As Boolean
         Try
             m_FunArgs = a_args
             m_AppEnv = a_env
@@ -334,7 +334,7 @@ Friend Class CFFBlockTransfer
     Private m_ParameterCounter As Integer
     Private m_JobCtrl As T_TASK_CONTROL
     Private m_FunArgs() As IFunctionArgument
-    Private m_AppEnv As MIDETRA.DTM.PrivateFunctions.IAppEnvironment
+    Private m_AppEnv As IKS.DTM.PrivateFunctions.IAppEnvironment
     Private WithEvents m_Comm As ICommunication
     Private WithEvents m_Timer As System.Timers.Timer
 

@@ -1,0 +1,17 @@
+Imports IKS.DTM.PrivateFunctions
+
+Namespace GUI.ParaProtection
+''' <summary>
+''' Parameter protection: Write sends the edited protection settings to the device. Function
+''' argument layout: 0 hardware write protection (read only), 1 software write locking (0 unlocked,
+''' 2457 locked), 2 local operation (0 disabled, 1 enabled); a grid row each.
+''' </summary>
+Public Class CParameterProtection
+    Inherits CParameterPanel
+
+    Public Sub New(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment)
+        MyBase.New(a_args, a_env, "ParaProtection", True)
+    End Sub
+
+End Class
+End Namespace

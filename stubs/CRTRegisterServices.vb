@@ -1,0 +1,34 @@
+' Stand-in for the FDT runtime's registration services (IKS.DTM.FDT.Runtime): the catalogue of the
+' DTM types announced at COM registration and the protocol each one uses, which the frame lists.
+Namespace IKS.DTM.FDT.Runtime
+
+    Public Class CRTRegisterServices
+
+        Public Enum RTCommProtocolId
+            RTCommProtocolIdBitstream
+        End Enum
+
+        Private Shared ReadOnly m_Catalogue As New Dictionary(Of String, RTCommProtocolId)
+
+        Public Shared Sub Register(ByVal a_Type As Type, ByVal a_Protocol As RTCommProtocolId)
+            SyncLock m_Catalogue
+                m_Catalogue(a_Type.FullName) = a_Protocol
+            End SyncLock
+        End Sub
+
+        Public Shared Sub Unregister(ByVal a_Type As Type)
+            SyncLock m_Catalogue
+                m_Catalogue.Remove(a_Type.FullName)
+            End SyncLock
+        End Sub
+
+        ''' <summary>A copy of the catalogue: registered type name and its protocol.</summary>
+        Public Shared Function GetCatalogue() As Dictionary(Of String, RTCommProtocolId)
+            SyncLock m_Catalogue
+                Return New Dictionary(Of String, RTCommProtocolId)(m_Catalogue)
+            End SyncLock
+        End Function
+
+    End Class
+
+End Namespace

@@ -49,7 +49,7 @@ Public Class CUtils
         Dim l_Table As New CTurboDataTable
         Try
             Dim l_DataSet As New DataSet
-            l_DataSet.ReadXml(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(GetType(CUtils).Assembly.Location), a_FileName))
+            l_DataSet.ReadXml(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(New Uri(GetType(CUtils).Assembly.CodeBase).LocalPath), a_FileName))
             l_Table.Merge(l_DataSet.Tables(a_TableName))
         Catch ex As Exception
             ShowException(MethodBase.GetCurrentMethod, ex, a_env)

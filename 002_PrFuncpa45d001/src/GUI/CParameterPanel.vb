@@ -112,14 +112,14 @@ Public Class CParameterPanel
 		FG_Std.Rows.Count = a_Count + 1
 	End Sub
 
-	''' <summary>Ends the transaction that runs: the connection closes, the grid is filled anew
-	''' and the footer shows a_Text.</summary>
+	''' <summary>Ends the transaction that runs: the connection closes, the footer shows a_Text,
+	''' the grid is filled anew and, last, the buttons turn on.</summary>
 	Protected Sub EndTransaction(ByVal a_Text As String)
 		CloseConnection()
 		m_InProgress = False
-		SetButtonState()
 		lblStatus.Text = a_Text
 		ShowValues()
+		SetButtonState()
 	End Sub
 
 	Private Function IsBound() As Boolean

@@ -208,11 +208,24 @@ Namespace C1.Win.C1FlexGrid
             End Get
             Set(ByVal a_Value As Boolean)
                 m_ExtendLastCol = a_Value
-                If a_Value AndAlso View.ColumnCount > 0 Then
-                    View.Columns(View.ColumnCount - 1).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
-                End If
+                ExtendLast()
             End Set
         End Property
+
+        Protected Overrides Sub OnResize(ByVal e As EventArgs)
+            MyBase.OnResize(e)
+            ExtendLast()
+        End Sub
+
+        ''' <summary>With ExtendLastCol, the last column grows into the width the others leave.</summary>
+        Private Sub ExtendLast()
+            If Not m_ExtendLastCol OrElse View.ColumnCount = 0 Then Exit Sub
+            Dim l_Width As Integer = ClientSize.Width - SystemInformation.VerticalScrollBarWidth - 2
+            For l_Index As Integer = 0 To View.ColumnCount - 2
+                l_Width -= View.Columns(l_Index).Width
+            Next
+            If l_Width > View.Columns(View.ColumnCount - 1).Width Then View.Columns(View.ColumnCount - 1).Width = l_Width
+        End Sub
 
         Public Property HighLight() As HighLightEnum
 

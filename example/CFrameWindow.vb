@@ -36,6 +36,7 @@ Public Class CFrameWindow
             End If
         Catch ex As Exception
             txtOutput.AppendText(ex.ToString() & vbCrLf)
+            Console.WriteLine(ex)
         End Try
     End Sub
 

@@ -104,7 +104,7 @@ Public Class CPanelTests
         ' 0 update command, 1 to 11 data blocks, 12 and 13 timeouts, 14 size.
         Dim l_Values As New List(Of String) From {"0", "0102030405060708090A0B0C0D0E0F10", "11"}
         l_Values.AddRange(Enumerable.Repeat("", 9))
-        l_Values.AddRange({"10", "10", "17"})
+        l_Values.AddRange({"200", "10", "17"})
         Dim l_Args() As IFunctionArgument = Bound(l_Env, l_Values.ToArray())
         Device(l_Env).SetItem("I0", "0", True)
         Dim l_Panel As Control = Open("ViewDiagnosis", l_Args, l_Env)

@@ -126,7 +126,6 @@ Public Class CPanelTests
         Dim l_Values As New List(Of String) From {"0", "", "", a_Spectrum.Substring(0, 222), a_Spectrum.Substring(222)}
         l_Values.AddRange(Enumerable.Repeat("", 9))
         l_Values.AddRange({"10", "10"})
-        Bound(a_Env, l_Values.ToArray())
         Device(a_Env).SetItem("I0", "0", True)
         Dim l_Panel As Control = Open("EmptySpectrumUpDownload", Bound(a_Env, l_Values.ToArray()), a_Env)
         Find(l_Panel, "txtFile").Text = IO.Path.GetTempFileName()

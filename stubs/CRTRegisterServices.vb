@@ -11,22 +11,16 @@ Namespace IKS.DTM.FDT.Runtime
         Private Shared ReadOnly m_Catalogue As New Dictionary(Of String, RTCommProtocolId)
 
         Public Shared Sub Register(ByVal a_Type As Type, ByVal a_Protocol As RTCommProtocolId)
-            SyncLock m_Catalogue
-                m_Catalogue(a_Type.FullName) = a_Protocol
-            End SyncLock
+            m_Catalogue(a_Type.FullName) = a_Protocol
         End Sub
 
         Public Shared Sub Unregister(ByVal a_Type As Type)
-            SyncLock m_Catalogue
-                m_Catalogue.Remove(a_Type.FullName)
-            End SyncLock
+            m_Catalogue.Remove(a_Type.FullName)
         End Sub
 
         ''' <summary>A copy of the catalogue: registered type name and its protocol.</summary>
         Public Shared Function GetCatalogue() As Dictionary(Of String, RTCommProtocolId)
-            SyncLock m_Catalogue
-                Return New Dictionary(Of String, RTCommProtocolId)(m_Catalogue)
-            End SyncLock
+            Return New Dictionary(Of String, RTCommProtocolId)(m_Catalogue)
         End Function
 
     End Class

@@ -148,15 +148,11 @@ Namespace FrameHost
             Return l_Value
         End Function
 
-        Public Property IsOpen() As Boolean
-
         Public Function openConnection(ByVal a_type As TValidateType) As Boolean Implements ICommunication.openConnection
-            IsOpen = True
             Return True
         End Function
 
         Public Sub closeConnection() Implements ICommunication.closeConnection
-            IsOpen = False
         End Sub
 
         Public Sub readAsync(ByVal a_item As String) Implements ICommunication.readAsync

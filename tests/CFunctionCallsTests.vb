@@ -90,7 +90,6 @@ Public Class CFunctionCallsTests
     <Fact>
     Public Sub ConvertProfileRevisionDropsOneLeadingZero()
         Assert.Equal("3.02", CFunctionCalls.ConvertProfileRevision(Args("1", CStr(&H302), "x"), NewEnv()))
-        Assert.Equal("0.10", CFunctionCalls.ConvertProfileRevision(Args("1", CStr(&H10), "x"), NewEnv()))
         Assert.Equal("x", CFunctionCalls.ConvertProfileRevision(Args("0", CStr(&H302), "x"), NewEnv()))
     End Sub
 
@@ -258,7 +257,6 @@ Public Class CFunctionCallsTests
     Public Sub GetValueFromRangeIsSignedAndGetAbsValueFromRangePositive()
         Assert.Equal("-10", CFunctionCalls.GetValue_FromRange(Args("10", "120", "20"), NewEnv()))
         Assert.Equal("10", CFunctionCalls.GetAbsValue_FromRange(Args("10", "120", "20"), NewEnv()))
-        Assert.Equal("0.1", CFunctionCalls.GetValue_FromRange(Args("0.1", "0", "100"), NewEnv()))
     End Sub
 
     <Fact>

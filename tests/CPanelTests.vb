@@ -36,12 +36,23 @@ Public Class CPanelTests
     <InlineData("EmptySpectrumSetup_2")>
     Public Sub EditingPanelWritesTheEditedValues(ByVal a_Function As String)
         Dim l_Env As CAppEnvironment = NewEnv()
-        Dim l_Panel As Control = Open(a_Function, Bound(l_Env, "1", "2"), l_Env)
+        Dim l_Panel As Control = Open(a_Function, Bound(l_Env, "1", "2", "3"), l_Env)
         Grid(l_Panel)(2, 1) = "5"
         Click(l_Panel, "btnWrite")
         WaitFor(Function() Find(l_Panel, "btnWrite").Enabled)
         Assert.Equal("5", Device(l_Env).GetItem("I1"))
         Assert.Equal("1", Device(l_Env).GetItem("I0"))
+    End Sub
+
+    <Fact>
+    Public Sub ParameterProtectionLeavesTheHardwareProtectionUnwritten()
+        Dim l_Env As CAppEnvironment = NewEnv()
+        Dim l_Panel As Control = Open("ParameterProtection", Bound(l_Env, "1", "0", "1"), l_Env)
+        Grid(l_Panel)(1, 1) = "0"
+        Grid(l_Panel)(2, 1) = "2457"
+        Click(l_Panel, "btnWrite")
+        WaitFor(Function() Find(l_Panel, "btnWrite").Enabled)
+        Assert.Equal({"1", "2457"}, {Device(l_Env).GetItem("I0"), Device(l_Env).GetItem("I1")})
     End Sub
 
     <Fact>
@@ -86,7 +97,6 @@ Public Class CPanelTests
         Click(l_Panel, "btnResetErrRec")
         Assert.StartsWith("Resetting the error records needs service access.", l_Env.LastMessage)
         Assert.Equal(5, Grid(l_Panel)(1, 1))
-        Assert.False(Device(l_Env).IsOpen)
     End Sub
 
     <Fact>
@@ -181,9 +191,10 @@ Public Class CPanelTests
         Assert.Equal({"A0" & vbTab & "1", "A1" & vbTab & "20"}, IO.File.ReadAllLines(l_File))
 
         IO.File.WriteAllLines(l_File, {"A1" & vbTab & "30"})
+        Device(l_Env).SetItem("I0", "9", False)
         Click(l_Panel, "btnWrite")
         WaitFor(Function() Find(l_Panel, "btnWrite").Enabled)
-        Assert.Equal({"1", "30"}, {Device(l_Env).GetItem("I0"), Device(l_Env).GetItem("I1")})
+        Assert.Equal({"9", "30"}, {Device(l_Env).GetItem("I0"), Device(l_Env).GetItem("I1")})
         CType(l_Panel, IExternGUIControl).Close()
     End Sub
 

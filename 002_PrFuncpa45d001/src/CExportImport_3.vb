@@ -4,7 +4,7 @@ Imports IKS.DTM.PrivateFunctions
 ''' Exports the device's values to the file named on the panel, ID and value a line with a tab
 ''' between, and imports such a file back. Update reads every argument from the device through
 ''' CFBT_2.UploadConfigData and saves them; Write reads the file into the arguments by ID and
-''' writes them to the device. Function argument layout: 0 to n-1 the configuration values, each
+''' writes only those to the device. Function argument layout: 0 to n-1 the configuration values, each
 ''' with its communication item.
 ''' </summary>
 Public Class CExportImport_3
@@ -34,13 +34,17 @@ Public Class CExportImport_3
     End Sub
 
     Protected Overrides Sub WriteValues()
+        Dim l_Named As New List(Of IFunctionArgument)
         For Each l_Line As String In System.IO.File.ReadAllLines(txtFile.Text)
             Dim l_Parts() As String = l_Line.Split(ControlChars.Tab)
             For Each l_Arg As IFunctionArgument In Me.FunctionArguments
-                If l_Parts.Length = 2 AndAlso l_Arg.ID = l_Parts(0) Then l_Arg.Value = l_Parts(1)
+                If l_Parts.Length = 2 AndAlso l_Arg.ID = l_Parts(0) Then
+                    l_Arg.Value = l_Parts(1)
+                    If Not l_Named.Contains(l_Arg) Then l_Named.Add(l_Arg)
+                End If
             Next
         Next
-        WriteToDevice(Me.FunctionArguments)
+        WriteToDevice(l_Named.ToArray())
     End Sub
 
     Private Sub m_FBT_JobFinished(ByVal a_Reason As CFBT_2.eJobFinishedReason) Handles m_FBT.JobFinished

@@ -98,10 +98,7 @@ Public Class CParameterPanel
 
 	''' <summary>Starts the write of Write; its end calls EndTransaction.</summary>
 	Protected Overridable Sub WriteValues()
-		For idx As Integer = 0 To Me.FunctionArguments.Length - 1
-			Me.FunctionArguments(idx).Value = CStr(FG_Std(idx + 1, 1))
-		Next
-		WriteToDevice(Me.FunctionArguments)
+		WriteRows(0, Me.FunctionArguments.Length - 1)
 	End Sub
 #End Region
 
@@ -110,6 +107,16 @@ Public Class CParameterPanel
 	'=============================================================================
 	Protected Sub SetRows(ByVal a_Count As Integer)
 		FG_Std.Rows.Count = a_Count + 1
+	End Sub
+
+	''' <summary>Puts the edited grid values of arguments a_First to a_Last into them and writes only those.</summary>
+	Protected Sub WriteRows(ByVal a_First As Integer, ByVal a_Last As Integer)
+		Dim l_Args As New List(Of IFunctionArgument)
+		For idx As Integer = a_First To a_Last
+			Me.FunctionArguments(idx).Value = CStr(FG_Std(idx + 1, 1))
+			l_Args.Add(Me.FunctionArguments(idx))
+		Next
+		WriteToDevice(l_Args.ToArray())
 	End Sub
 
 	''' <summary>Ends the transaction that runs: the connection closes, the footer shows a_Text,

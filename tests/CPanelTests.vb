@@ -108,21 +108,44 @@ Public Class CPanelTests
         Assert.Equal({"80", "F4", "1234", "AABBCCDD01"}, {Grid(l_Panel)(1, 1), Grid(l_Panel)(2, 1), Grid(l_Panel)(3, 1), Grid(l_Panel)(4, 1)})
     End Sub
 
-    <Fact>
-    Public Sub DiagnosisReadsTheAnalysisDataBlockAndShowsItsBytes()
-        Dim l_Env As CAppEnvironment = NewEnv()
+    Private Function DiagnosisArgs(ByVal a_Env As IAppEnvironment) As IFunctionArgument()
         ' 0 update command, 1 to 11 data blocks, 12 and 13 timeouts, 14 size.
         Dim l_Values As New List(Of String) From {"0", "0102030405060708090A0B0C0D0E0F10", "11"}
         l_Values.AddRange(Enumerable.Repeat("", 9))
         l_Values.AddRange({"200", "10", "17"})
-        Dim l_Args() As IFunctionArgument = Bound(l_Env, l_Values.ToArray())
-        Device(l_Env).SetItem("I0", "0", True)
-        Dim l_Panel As Control = Open("ViewDiagnosis", l_Args, l_Env)
+        Dim l_Args() As IFunctionArgument = Bound(a_Env, l_Values.ToArray())
+        Device(a_Env).SetItem("I0", "0", True)
+        Return l_Args
+    End Function
+
+    <Fact>
+    Public Sub DiagnosisReadsTheAnalysisDataBlockAndShowsItsBytes()
+        Dim l_Env As CAppEnvironment = NewEnv()
+        Dim l_Panel As Control = Open("ViewDiagnosis", DiagnosisArgs(l_Env), l_Env)
         Assert.False(Find(l_Panel, "btnUpdate").Enabled)
         WaitFor(Function() Find(l_Panel, "btnUpdate").Enabled)
         Assert.StartsWith("Analysis data read at ", Status(l_Panel))
         Assert.Equal({"0000", "01 02 03 04 05 06 07 08 09 0A 0B 0C 0D 0E 0F 10", "0010", "11"}, {Grid(l_Panel)(1, 0), Grid(l_Panel)(1, 1), Grid(l_Panel)(2, 0), Grid(l_Panel)(2, 1)})
         CType(l_Panel, IExternGUIControl).Close()
+    End Sub
+
+    ''' <summary>
+    ''' A transfer whose update command has no item doesn't start; one whose request can't be sent
+    ''' (the device takes no item Nothing) ends at once. Either ends the transaction, once: closing
+    ''' the panel after it changes nothing.
+    ''' </summary>
+    <Theory>
+    <InlineData(0, "", "The device is not connected: the transfer did not start.")>
+    <InlineData(1, Nothing, "The transfer ended: ConnectionBroken.")>
+    Public Sub DiagnosisEndsATransferThatFails(ByVal a_Index As Integer, ByVal a_Item As String, ByVal a_Status As String)
+        Dim l_Env As CAppEnvironment = NewEnv()
+        Dim l_Args() As IFunctionArgument = DiagnosisArgs(l_Env)
+        CType(l_Args(a_Index), CFunctionArgument).CommunicationItem = a_Item
+        Dim l_Panel As Control = Open("ViewDiagnosis", l_Args, l_Env)
+        Dim l_Status As Control = Find(l_Panel, "lblStatus")
+        WaitFor(Function() Find(l_Panel, "btnUpdate").Enabled)
+        CType(l_Panel, IExternGUIControl).Close()
+        Assert.Equal(a_Status, l_Status.Text)
     End Sub
 
     ''' <summary>A 64-point empty spectrum of type 0; a_Points other than 64 makes it one GetES refuses.</summary>
@@ -178,6 +201,20 @@ Public Class CPanelTests
         CType(l_Panel, IExternGUIControl).Close()
     End Sub
 
+    ''' <summary>The empty spectrum's transfer fails as the analysis data's does (DiagnosisEndsATransferThatFails).</summary>
+    <Theory>
+    <InlineData(0, "", "The device is not connected: the transfer did not start.")>
+    <InlineData(3, Nothing, "The transfer ended: ConnectionBroken.")>
+    Public Sub EmptySpectrumEndsATransferThatFails(ByVal a_Index As Integer, ByVal a_Item As String, ByVal a_Status As String)
+        Dim l_Env As CAppEnvironment = NewEnv()
+        Dim l_Panel As Control = SpectrumPanel(l_Env, Spectrum("FFFF"))
+        CType(CType(l_Panel, JALDETO.GUI.CJaldetoAuxPrivateGUIComm).FunctionArguments(a_Index), CFunctionArgument).CommunicationItem = a_Item
+        Click(l_Panel, "btnUpdate")
+        WaitFor(Function() Find(l_Panel, "btnUpdate").Enabled)
+        Assert.Equal(a_Status, Status(l_Panel))
+        CType(l_Panel, IExternGUIControl).Close()
+    End Sub
+
     <Fact>
     Public Sub ExportWritesTheDeviceValuesAndImportWritesThemBack()
         Dim l_Env As CAppEnvironment = NewEnv()
@@ -195,6 +232,20 @@ Public Class CPanelTests
         Click(l_Panel, "btnWrite")
         WaitFor(Function() Find(l_Panel, "btnWrite").Enabled)
         Assert.Equal({"9", "30"}, {Device(l_Env).GetItem("I0"), Device(l_Env).GetItem("I1")})
+        CType(l_Panel, IExternGUIControl).Close()
+    End Sub
+
+    <Fact>
+    Public Sub ExportEndsWhenAnItemAnswersWithAnError()
+        Dim l_Env As CAppEnvironment = NewEnv()
+        Dim l_Args() As IFunctionArgument = Bound(l_Env, "1", "2")
+        CType(l_Args(1), CFunctionArgument).CommunicationItem = "Unknown"
+        Dim l_Panel As Control = Open("ExportImport_3", l_Args, l_Env)
+        Dim l_File As String = IO.Path.GetTempFileName()
+        Find(l_Panel, "txtFile").Text = l_File
+        Click(l_Panel, "btnUpdate")
+        WaitFor(Function() Find(l_Panel, "btnUpdate").Enabled)
+        Assert.Equal({"A0" & vbTab & "1", "A1" & vbTab & "2"}, IO.File.ReadAllLines(l_File))
         CType(l_Panel, IExternGUIControl).Close()
     End Sub
 

@@ -125,7 +125,7 @@ Friend Class CFBT_2
 
     Public ReadOnly Property IsInProgress() As Boolean
         Get
-            ' Every successful path sets NoAction before raising JobFinished.
+            ' Every path sets NoAction before raising JobFinished.
             Return (m_JobCtrl.State <> eStates.NoAction)
         End Get
     End Property
@@ -186,7 +186,7 @@ Friend Class CFBT_2
 
         ' Layout relative to aEmptySpectrumOffset: +0 is the update parameter, +3 to +12 hold
         ' the data chunks, +14 is the update timeout and +15 the repeat timeout.
-        InitJob(aEmptySpectrumOffset + 0)
+        If Not InitJob(aEmptySpectrumOffset + 0) Then Return False
         m_JobCtrl.UpdateParam = aEmptySpectrumOffset + 0
         m_JobCtrl.DataBeginParam = aEmptySpectrumOffset + 3
         m_JobCtrl.DataEndParam = aEmptySpectrumOffset + 12
@@ -207,7 +207,7 @@ Friend Class CFBT_2
         Dim lParameterCounter As Integer
         Dim I As Integer
 
-        InitJob(aEmptySpectrumOffset + 0)
+        If Not InitJob(aEmptySpectrumOffset + 0) Then Return False
         m_JobCtrl.UpdateParam = aEmptySpectrumOffset + 0
         m_JobCtrl.DataBeginParam = aEmptySpectrumOffset + 3
         m_JobCtrl.DataEndParam = aEmptySpectrumOffset + 12
@@ -248,7 +248,7 @@ Friend Class CFBT_2
 
         ' Layout relative to aAnalysisDataOffset: +0 is the update parameter, +1 to +11 are
         ' eleven data parameters, +12 is the update timeout and +13 the repeat timeout.
-        InitJob(aAnalysisDataOffset + 0)
+        If Not InitJob(aAnalysisDataOffset + 0) Then Return False
         m_JobCtrl.UpdateParam = aAnalysisDataOffset + 0
         m_JobCtrl.DataBeginParam = aAnalysisDataOffset + 1
         m_JobCtrl.DataEndParam = aAnalysisDataOffset + 11
@@ -380,6 +380,7 @@ Friend Class CFBT_2
             m_Comm.readAsync(m_FunArgs(aArgIndex).CommunicationItem)
         Catch ex As Exception
             m_AppEnv.ShowMessage("Error reading parameter" & vbCrLf & ex.Message, "Read Request", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+            CancelJob(eJobFinishedReason.ConnectionBroken)
             Exit Sub
         End Try
 
@@ -397,6 +398,7 @@ Friend Class CFBT_2
             m_Comm.readAsyncGroup(aCommItems)
         Catch ex As Exception
             m_AppEnv.ShowMessage("Error reading parameters" & vbCrLf & ex.Message, "Read Request", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+            CancelJob(eJobFinishedReason.ConnectionBroken)
             Exit Sub
         End Try
 
@@ -410,6 +412,7 @@ Friend Class CFBT_2
             m_Comm.writeAsync(m_FunArgs(aArgIndex).CommunicationItem, aArgValue)
         Catch ex As Exception
             m_AppEnv.ShowMessage("Error writing parameter" & vbCrLf & ex.Message, "Write Request", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+            CancelJob(eJobFinishedReason.ConnectionBroken)
             Exit Sub
         End Try
     End Sub
@@ -425,6 +428,7 @@ Friend Class CFBT_2
             m_Comm.writeAsyncGroup(aCommItems, aArgValues)
         Catch ex As Exception
             m_AppEnv.ShowMessage("Error writing parameters" & vbCrLf & ex.Message, "Write Request", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+            CancelJob(eJobFinishedReason.ConnectionBroken)
             Exit Sub
         End Try
 
@@ -460,6 +464,7 @@ Friend Class CFBT_2
     Public Sub CancelJob(ByVal a_reason As eJobFinishedReason)
         m_JobCtrl.TaskFailed = True
         m_JobCtrl.FinishReason = a_reason
+        m_JobCtrl.State = eStates.NoAction
 
         If (m_Comm Is Nothing = False) Then m_Comm.abortAllAsync()
         RaiseEvent JobFinished(m_JobCtrl.FinishReason)
@@ -506,6 +511,7 @@ Friend Class CFBT_2
                 ' The remaining states map the error to the phase it happened in: starting the
                 ' update, polling its status, or transferring data.
                 Case eStates.CompleteUpload
+                    m_ParameterCounter -= 1
                     If m_ParameterCounter = 0 Then
                         m_JobCtrl.State = eStates.NoAction
                         RaiseEvent JobFinished(eJobFinishedReason.Success)

@@ -74,6 +74,7 @@ Friend Class CFFBlockTransfer
             ' The timer must fire once per Timeout call. Repeat ticks would poll again in the
             ' wrong state.
             m_Timer.AutoReset = False
+            m_Timer.SynchronizingObject = Me
             m_Comm.openConnection(TValidateType.vtOpenConnection)
             Return True
         Catch ex As Exception
@@ -82,7 +83,7 @@ Friend Class CFFBlockTransfer
         End Try
     End Function
     Public Function ReadEmptySpectrum(ByVal aEmptySpectrumOffset As Integer) As Boolean
-        InitJob(aEmptySpectrumOffset + 0)
+        If Not InitJob(aEmptySpectrumOffset + 0) Then Return False
 
         m_JobCtrl.UpdateParam = aEmptySpectrumOffset + 0
         m_JobCtrl.DataBeginParam = aEmptySpectrumOffset + 3
@@ -103,7 +104,7 @@ Friend Class CFFBlockTransfer
         Dim i, c As Integer
         Dim s As String
 
-        InitJob(aEmptySpectrumOffset + 0)
+        If Not InitJob(aEmptySpectrumOffset + 0) Then Return False
 
         m_JobCtrl.UpdateParam = aEmptySpectrumOffset + 0
         m_JobCtrl.DataBeginParam = aEmptySpectrumOffset + 3
@@ -136,7 +137,7 @@ Friend Class CFFBlockTransfer
     End Function
 
     Public Function ReadAnalysisData(ByVal aAnalysisDataOffset As Integer) As Boolean
-        InitJob(aAnalysisDataOffset + 0)
+        If Not InitJob(aAnalysisDataOffset + 0) Then Return False
 
         m_JobCtrl.UpdateParam = aAnalysisDataOffset + 0
         ' The analysis layout is the update parameter at +0, data at +1 to +11 and timeouts at +12
@@ -347,6 +348,7 @@ Friend Class CFFBlockTransfer
             m_Comm.readAsync(m_FunArgs(aArgIndex).CommunicationItem)
         Catch ex As Exception
             m_AppEnv.ShowMessage("Error reading parameter" + vbCrLf + ex.Message, "Read Request", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Warning, Windows.Forms.MessageBoxDefaultButton.Button1)
+            CancelJob(eJobFinishedReason.ConnectionBroken)
         End Try
     End Sub
     Private Sub ReadParameters(ByVal aCommItems() As String)
@@ -360,6 +362,7 @@ Friend Class CFFBlockTransfer
             m_Comm.readAsyncGroup(aCommItems)
         Catch ex As Exception
             m_AppEnv.ShowMessage("Error reading parameters" + vbCrLf + ex.Message, "Read Request", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Warning, Windows.Forms.MessageBoxDefaultButton.Button1)
+            CancelJob(eJobFinishedReason.ConnectionBroken)
         End Try
     End Sub
 
@@ -372,6 +375,7 @@ Friend Class CFFBlockTransfer
             m_Comm.writeAsync(m_FunArgs(aArgIndex).CommunicationItem, aArgValue)
         Catch ex As Exception
             m_AppEnv.ShowMessage("Error writing parameter" + vbCrLf + ex.Message, "Write Request", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Warning, Windows.Forms.MessageBoxDefaultButton.Button1)
+            CancelJob(eJobFinishedReason.ConnectionBroken)
         End Try
     End Sub
     Private Sub WriteParameters(ByVal aCommItems() As String, ByVal aArgValues() As String)
@@ -385,12 +389,13 @@ Friend Class CFFBlockTransfer
             m_Comm.writeAsyncGroup(aCommItems, aArgValues)
         Catch ex As Exception
             m_AppEnv.ShowMessage("Error writing parameters" + vbCrLf + ex.Message, "Write Request", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Warning, Windows.Forms.MessageBoxDefaultButton.Button1)
+            CancelJob(eJobFinishedReason.ConnectionBroken)
         End Try
     End Sub
 
     Private Function InitJob(ByVal aVerificationCommItem As Integer) As Boolean
-        ' Only the update parameter's communication item is checked. The public callers go on even
-        ' when this returns False.
+        ' Only the update parameter's communication item is checked. The public callers return False
+        ' without starting the job when this returns False.
         If (m_FunArgs(aVerificationCommItem).CommunicationItem = "") Then
             m_AppEnv.ShowMessage("Device is not connected", "Diagnosis Data Transfer", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Warning, Windows.Forms.MessageBoxDefaultButton.Button1)
             Return False
@@ -406,8 +411,8 @@ Friend Class CFFBlockTransfer
         Return True
     End Function
     Public Sub TerminateJob()
-        ' Cancelling takes effect only when the next read, write or error event arrives. Until
-        ' then the send helpers skip their requests while the flag is set.
+        ' Cancelling takes effect when the next read, write or error event arrives or the timer
+        ' between polls fires. Until then the send helpers skip their requests while the flag is set.
         m_JobCtrl.CancelJob = True
     End Sub
     Public Sub CancelJob(ByVal a_reason As eJobFinishedReason)
@@ -596,8 +601,12 @@ Friend Class CFFBlockTransfer
         End Select
     End Sub
     Private Sub TimeElapsed(ByVal a_Obj As Object, ByVal a_EventArgs As ElapsedEventArgs) Handles m_Timer.Elapsed
-        ' Elapsed runs on a thread-pool thread because no SynchronizingObject is set.
+        ' Elapsed runs on the control's thread once its handle exists (SynchronizingObject).
         m_Timer.Enabled() = False
+        If m_JobCtrl.CancelJob = True Then
+            CancelJob(eJobFinishedReason.UserRequest)
+            Exit Sub
+        End If
         Select Case m_JobCtrl.State
             Case eStates.AnalysisTimeout
                 m_JobCtrl.State = eStates.AnalysisUpdateInProgress

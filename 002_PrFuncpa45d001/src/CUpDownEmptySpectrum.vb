@@ -55,7 +55,7 @@ Public Class CUpDownEmptySpectrum
     Protected Overrides Sub ReadValues()
         m_Writing = False
         m_Transfer.TransferText = Me.Translator.GetEntry("ES_Reading")
-        m_Transfer.ReadEmptySpectrum(C_EmptySpectrum)
+        If Not m_Transfer.ReadEmptySpectrum(C_EmptySpectrum) Then EndTransaction(Me.Translator.GetEntry("Transfer_NotStarted"))
     End Sub
 
     Protected Overrides Sub WriteValues()
@@ -63,7 +63,7 @@ Public Class CUpDownEmptySpectrum
         If Not Check(l_Data) Then Exit Sub
         m_Writing = True
         m_Transfer.TransferText = Me.Translator.GetEntry("ES_Writing")
-        m_Transfer.WriteEmptySpectrum(C_EmptySpectrum, l_Data)
+        If Not m_Transfer.WriteEmptySpectrum(C_EmptySpectrum, l_Data) Then EndTransaction(Me.Translator.GetEntry("Transfer_NotStarted"))
     End Sub
 
     ''' <summary>True when GetES takes a_Data; else the transaction ends with GetES's reason.</summary>

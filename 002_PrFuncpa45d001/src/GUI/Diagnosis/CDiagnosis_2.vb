@@ -41,7 +41,7 @@ Public Class CDiagnosis_2
             m_FBT = New CFBT_2
             m_FBT.Init(Me.FunctionArguments, Me.AppEnvironment)
         End If
-        m_FBT.ReadAnalysisData(C_AnalysisData)
+        If Not m_FBT.ReadAnalysisData(C_AnalysisData) Then EndTransaction(Me.Translator.GetEntry("Transfer_NotStarted"))
     End Sub
 
     Private Sub m_FBT_JobFinished(ByVal a_Reason As CFBT_2.eJobFinishedReason) Handles m_FBT.JobFinished

@@ -1,6 +1,6 @@
 Imports pa45d001_1_00
 
-''' <summary>Jobs 1-4: the DTM part as the frame uses it.</summary>
+''' <summary>The DTM part as the frame uses it.</summary>
 Public Class CDtmTests
 
     <Fact>

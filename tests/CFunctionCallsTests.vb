@@ -1,6 +1,6 @@
 Imports PrFunc_pa45d001.GeneralUse
 
-''' <summary>Jobs 5-32: the value functions of CFunctionCalls, called as the frame calls them.</summary>
+''' <summary>The value functions of CFunctionCalls, called as the frame calls them.</summary>
 Public Class CFunctionCallsTests
 
     Private Function Flags(ByVal a_Args() As IFunctionArgument) As String

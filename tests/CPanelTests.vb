@@ -1,7 +1,7 @@
 Imports PrFunc_pa45d001
 Imports PrFunc_pa45d001.GeneralUse
 
-''' <summary>Jobs 33-44: the panels, opened through their factories on the simulated device.</summary>
+''' <summary>The panels, opened through their factories on the simulated device.</summary>
 Public Class CPanelTests
 
     ''' <summary>Opens the panel of a_Function as the frame does: by name, in CFunctionCalls or CMethods.</summary>

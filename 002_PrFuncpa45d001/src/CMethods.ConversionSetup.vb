@@ -12,7 +12,6 @@ Partial Public Class CMethods
     ''' is cached between calls.
     ''' </summary>
     Public Shared Function ConversionSetup(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment) As IExternGUIControl
-        Dim f_control As IExternGUIControl = New CMethodConversionSetup(a_args, a_env)
-        Return f_control
+        Return New CMethodConversionSetup(a_args, a_env)
     End Function
 End Class

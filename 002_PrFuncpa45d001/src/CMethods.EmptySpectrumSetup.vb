@@ -12,7 +12,6 @@ Partial Public Class CMethods
     ''' handed straight to its constructor.
     ''' </summary>
     Public Shared Function EmptySpectrumSetup_2(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment) As IExternGUIControl
-        Dim f_control As IExternGUIControl = New CMethodEmptySpectrumSetup_2(a_args, a_env)
-        Return f_control
+        Return New CMethodEmptySpectrumSetup_2(a_args, a_env)
     End Function
 End Class

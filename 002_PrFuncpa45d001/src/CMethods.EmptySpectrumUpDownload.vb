@@ -12,7 +12,6 @@ Partial Public Class CMethods
     ''' separate new instance.
     ''' </summary>
     Public Shared Function EmptySpectrumUpDownload(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment) As IExternGUIControl
-        Dim f_control As IExternGUIControl = New CUpDownEmptySpectrum(a_args, a_env)
-        Return f_control
+        Return New CUpDownEmptySpectrum(a_args, a_env)
     End Function
 End Class

@@ -12,7 +12,6 @@ Partial Public Class CMethods
     ''' its constructor.
     ''' </summary>
     Public Shared Function ExportImport_3(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment) As IExternGUIControl
-        Dim f_control As IExternGUIControl = New CExportImport_3(a_args, a_env)
-        Return f_control
+        Return New CExportImport_3(a_args, a_env)
     End Function
 End Class

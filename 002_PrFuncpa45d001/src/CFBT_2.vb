@@ -707,7 +707,7 @@ Friend Class CFBT_2
 #End Region
 
 #Region "Upload functions"
-    Public Sub UploadConfigData(ByVal aDataStartParam As Integer, ByVal aDataParamCount As Integer)
+    Public Sub UploadConfigData(ByVal aDataStartParam As Integer, ByVal aDataEndParam As Integer)
         Dim lParameterList() As String
         Dim lParameterCounter As Integer
         Dim I As Integer
@@ -717,9 +717,8 @@ Friend Class CFBT_2
 
         ' Setup beginning and ending parameter of the sequence
         m_JobCtrl.DataBeginParam = aDataStartParam
-        ' aDataParamCount is used as the inclusive last index, not as a count. Arguments with
-        ' an empty communication item are left out of the group read.
-        m_JobCtrl.DataEndParam = aDataParamCount
+        ' Arguments with an empty communication item are left out of the group read.
+        m_JobCtrl.DataEndParam = aDataEndParam
 
         ' Build command array based on argument tags (only upload pending arguments)
         lParameterCounter = 0

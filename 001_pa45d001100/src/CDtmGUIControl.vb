@@ -26,7 +26,7 @@ Public Class CDtmGUIControl
 
     Public ReadOnly Property AssemblyName() As String
         Get
-            Return CType(System.Reflection.Assembly.GetExecutingAssembly().ToString(), String)
+            Return System.Reflection.Assembly.GetExecutingAssembly().ToString()
         End Get
     End Property
 

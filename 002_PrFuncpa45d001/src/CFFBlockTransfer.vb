@@ -225,7 +225,7 @@ Friend Class CFFBlockTransfer
 
         ' This reads bytes 2-3 after their swap, so the value is 0 to 65535. 65535 means no
         ' further block is converted.
-        PocAn = System.Int32.Parse(System.BitConverter.ToUInt16(a_ArrB, 2).ToString) 'zmena
+        PocAn = System.BitConverter.ToUInt16(a_ArrB, 2) 'zmena
         If PocAn <> 65535 Then
             ' The four 2-byte words at PocAn are swapped only when the buffer runs past PocAn + 8
             ' bytes. For example, PocAn = 300 needs u of at least 309.
@@ -602,7 +602,7 @@ Friend Class CFFBlockTransfer
     End Sub
     Private Sub TimeElapsed(ByVal a_Obj As Object, ByVal a_EventArgs As ElapsedEventArgs) Handles m_Timer.Elapsed
         ' Elapsed runs on the control's thread once its handle exists (SynchronizingObject).
-        m_Timer.Enabled() = False
+        m_Timer.Enabled = False
         If m_JobCtrl.CancelJob = True Then
             CancelJob(eJobFinishedReason.UserRequest)
             Exit Sub

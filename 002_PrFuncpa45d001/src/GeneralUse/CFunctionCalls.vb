@@ -140,7 +140,6 @@ Public Class CFunctionCalls
         Dim l_MinLength As Integer
         l_MinLength = "0x".Length + a_args(3).IntValue          '8
 
-        Dim l_ReturnValue As String
         Dim l_Error As Boolean
         Dim l_ValueID As String
 
@@ -175,10 +174,7 @@ Public Class CFunctionCalls
             l_ValueID = "0x" & a_args(2).DefaultValue.ToUpper
         End If
 
-
-        l_ReturnValue = l_ValueID
-
-        Return l_ReturnValue
+        Return l_ValueID
 
 
     End Function
@@ -403,22 +399,22 @@ Public Class CFunctionCalls
                 'Eine Connect Offline Meldung darf nicht aufgehen. Änderungen sollen nicht nuru Database sondern gleichzeitig
                 'auch im Gerät mitgegeben werden.)
 
-                Dim l_temp As CJaldetoPrivateGUITranslator = New CJaldetoPrivateGUITranslator(a_env)
-                l_temp.AddDictionaryFile("PrFunc_pa45d001")
-                l_temp.RunTranslation(a_env.Language)
-                Dim l_temp_string As String
+                Dim l_translator As CJaldetoPrivateGUITranslator = New CJaldetoPrivateGUITranslator(a_env)
+                l_translator.AddDictionaryFile("PrFunc_pa45d001")
+                l_translator.RunTranslation(a_env.Language)
+                Dim l_message As String
 
-                Dim l_ident_new_value As String = l_temp.GetEntry("Ident_Number_TBSlot" & "_" & a_args(0).Value)
-                Dim l_ident_def_value As String = l_temp.GetEntry("Ident_Number_TBSlot" & "_" & a_args(0).DefaultValue)
+                Dim l_ident_new_value As String = l_translator.GetEntry("Ident_Number_TBSlot" & "_" & a_args(0).Value)
+                Dim l_ident_def_value As String = l_translator.GetEntry("Ident_Number_TBSlot" & "_" & a_args(0).DefaultValue)
 
-                l_temp_string = String.Format(l_temp.GetEntry("msg_Ident_Number_change_by_validation"), l_ident_new_value, l_ident_def_value)
+                l_message = String.Format(l_translator.GetEntry("msg_Ident_Number_change_by_validation"), l_ident_new_value, l_ident_def_value)
 
                 ' Button2 is the default, so pressing Enter answers No and nothing is written.
-                Dim l_temp_val As DialogResult = CUtils.FrameMessage(a_env, _
-                l_temp_string, _
+                Dim l_answer As DialogResult = CUtils.FrameMessage(a_env, _
+                l_message, _
                 "$cap_Warning", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
 
-                If l_temp_val = DialogResult.Yes Then
+                If l_answer = DialogResult.Yes Then
                     a_args(1).IntValue = CInt(a_args(2).DefaultValue)
 
                     'HINT 26.08.2010 es darf erst nach dem Benutzer Yes ein Schreiben ins Gerät gemacht werden.
@@ -513,14 +509,14 @@ Public Class CFunctionCalls
         '****************************************************
 
 
-        Dim l_temp As Boolean = CUtils.FrameMessage(a_env, _
+        Dim l_answered_no As Boolean = CUtils.FrameMessage(a_env, _
                                                              "$msg_WouldYouLikeSetDefaultTOT", "$cpt_SetDefault_FB", _
                                                              MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) _
                                                              = Windows.Forms.DialogResult.No
 
         ' Answering No returns True before any value is touched.
-        If l_temp = True Then
-            Return l_temp
+        If l_answered_no = True Then
+            Return l_answered_no
         End If
 
 
@@ -823,20 +819,14 @@ Public Class CFunctionCalls
         l_AnalogPoint = a_args(0).DoubleValue / 100
         l_AnalogPoint *= (a_args(8).DoubleValue - a_args(9).DoubleValue)
 
-        Dim l_ReturnValue As String
-        l_ReturnValue = CUtils.AdjustDoubleToSingle(Math.Abs(l_AnalogPoint)).ToString
-
-        Return l_ReturnValue
+        Return CUtils.AdjustDoubleToSingle(Math.Abs(l_AnalogPoint)).ToString
 
     End Function
 
     Public Shared Function GetLinkedValue(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, _
                                             ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment) As String
 
-        Dim l_ReturnValue As String
-        l_ReturnValue = a_args(0).Value
-
-        Return l_ReturnValue
+        Return a_args(0).Value
 
 
     End Function
@@ -850,10 +840,7 @@ Public Class CFunctionCalls
         l_value = a_args(0).DoubleValue / 100
         l_value = l_value * (a_args(2).DoubleValue - a_args(1).DoubleValue)
 
-        Dim l_ReturnValue As String
-        l_ReturnValue = CUtils.AdjustDoubleToSingle(l_value).ToString
-
-        Return l_ReturnValue
+        Return CUtils.AdjustDoubleToSingle(l_value).ToString
 
     End Function
 
@@ -865,10 +852,7 @@ Public Class CFunctionCalls
         l_value = a_args(0).DoubleValue / 100
         l_value = l_value * (a_args(2).DoubleValue - a_args(1).DoubleValue)
 
-        Dim l_ReturnValue As String
-        l_ReturnValue = CUtils.AdjustDoubleToSingle(Math.Abs(l_value)).ToString
-
-        Return l_ReturnValue
+        Return CUtils.AdjustDoubleToSingle(Math.Abs(l_value)).ToString
 
     End Function
 
@@ -890,13 +874,13 @@ Public Class CFunctionCalls
                 p_args(0) = a_args(0)
                 p_args(1) = a_args(l_index)
                 p_args(2) = a_args(1)
-                Dim l_temp As String
-                l_temp = a_args(1).Value
+                Dim l_source_unit As String
+                l_source_unit = a_args(1).Value
                 p_args(3) = a_args(l_index + 1)
                 CUnitConversion.DoUnitConversion(p_args, a_env)
                 ' args(1) is restored after each pass, so every pair converts from the same unit
                 ' value.
-                a_args(1).Value = l_temp
+                a_args(1).Value = l_source_unit
             Next
 
             Return True
@@ -919,7 +903,7 @@ Public Class CFunctionCalls
         Dim l_HelpParam() As IKS.DTM.PrivateFunctions.IFunctionArgument
         ReDim l_HelpParam(3)
 
-        Dim l_temp As Double
+        Dim l_default_limit As Double
 
         Dim lo_TimeBaseForTotalFlow As Double = 43800
 
@@ -945,13 +929,13 @@ Public Class CFunctionCalls
 
         CUnitConversion.DoUnitConversion(l_HelpParam, a_env)
 
-        l_temp = CUtils.AdjustDoubleToSingle(l_HelpParam(3).DoubleValue)
+        l_default_limit = CUtils.AdjustDoubleToSingle(l_HelpParam(3).DoubleValue)
 
         ' args(1) and args(2) served as conversion slots and are restored before returning.
         a_args(1).DoubleValue = l_CurrentValue
         a_args(2).IntValue = l_OldTargetUnit
 
-        Return l_temp.ToString
+        Return l_default_limit.ToString
 
     End Function
 
